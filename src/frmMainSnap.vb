@@ -304,15 +304,14 @@ indirect:
   End Function
 
   Private Sub timerHotKey_Tick(sender As System.Object, e As System.EventArgs) Handles timerHotKey.Tick
-    ' Any nonzero result counts as down, which also includes a key pressed since the previous
-    ' poll.
-    Dim bCtrl As Boolean = (GetAsyncKeyState(Keys.ControlKey) <> 0)
-    Dim bShift As Boolean = (GetAsyncKeyState(Keys.ShiftKey) <> 0)
+    ' Only bit &H8000 means down now; the low bit (pressed since the previous call) is ignored.
+    Dim bCtrl As Boolean = ((GetAsyncKeyState(Keys.ControlKey) And &H8000) <> 0)
+    Dim bShift As Boolean = ((GetAsyncKeyState(Keys.ShiftKey) And &H8000) <> 0)
     Dim bF As Boolean
     Dim bS As Boolean
     If bCtrl And bShift Then
-      bF = (GetAsyncKeyState(Keys.F) <> 0)
-      bS = (GetAsyncKeyState(Keys.S) <> 0)
+      bF = ((GetAsyncKeyState(Keys.F) And &H8000) <> 0)
+      bS = ((GetAsyncKeyState(Keys.S) And &H8000) <> 0)
       ' F is tested before S and sets the latch, so if both are down in the same tick only a new
       ' FOID is generated.
       If bF And Not _bHotKeyDown Then

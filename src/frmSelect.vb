@@ -44,7 +44,10 @@ Public Class frmSelect
                      New Rectangle(_Cursor.X - _xHalfSize, _Cursor.Y - _yHalfSize, _xHalfSize * 2, _yHalfSize * 2), _
                      GraphicsUnit.Pixel)
         g.Dispose()
-        b.Save(_sSaveJPG, Imaging.ImageFormat.Jpeg)
+        ' Written through a file stream: a path handed to GDI+ gets no MONO_IOMAP mapping.
+        Using oJPG As IO.Stream = IO.File.Create(_sSaveJPG)
+            b.Save(oJPG, Imaging.ImageFormat.Jpeg)
+        End Using
 
         CleanFormClose()
     End Sub
