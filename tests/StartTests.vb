@@ -4,11 +4,11 @@
 Public Class StartTests
 
     ''' <summary>
-    ''' Runs valviTro.exe (from the test folder: the loaded copy may be a shadow) with sArgument;
+    ''' Runs valviTro.exe with sArgument;
     ''' True when it ends by itself, without error, within iSeconds.
     ''' </summary>
     Private Function RunsToEnd(ByVal sArgument As String, ByVal iSeconds As Integer) As Boolean
-        Dim sExe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "valviTro.exe")
+        Dim sExe As String = Path.Combine(getAppPath(), "valviTro.exe")
         Dim oStart As New ProcessStartInfo("mono", """" & sExe & """ " & sArgument) With {.UseShellExecute = False}
         Using oRun As Process = Process.Start(oStart)
             If oRun.WaitForExit(iSeconds * 1000) Then Return oRun.ExitCode = 0
@@ -19,8 +19,8 @@ Public Class StartTests
 
     Private Function WriteMiniconfig(ByVal sJSON As String) As String
         Dim sName As String = "test-" & Guid.NewGuid.ToString("N")
-        Directory.CreateDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "miniconfigs"))
-        File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "miniconfigs", sName), sJSON)
+        Directory.CreateDirectory(Path.Combine(getAppPath(), "miniconfigs"))
+        File.WriteAllText(Path.Combine(getAppPath(), "miniconfigs", sName), sJSON)
         Return sName
     End Function
 

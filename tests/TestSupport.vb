@@ -13,9 +13,18 @@ Imports NetTopologySuite.IO.Esri
 Public Module TestSupport
 
     ''' <summary>
+    ''' Answers armed and not yet used; each test starts with none, so none answers another test.
+    ''' </summary>
+    Private ReadOnly _lArmed As New List(Of Timer)
+
+    ''' <summary>
     ''' Points the settings at a new empty folder and returns a new empty root folder.
     ''' </summary>
     Public Function FreshRoot() As String
+        For Each oTimer As Timer In _lArmed
+            oTimer.Dispose()
+        Next
+        _lArmed.Clear()
         Dim sTemp As String = Path.Combine(Path.GetTempPath(), "valviTro.Tests", Guid.NewGuid.ToString("N"))
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(sTemp, "config"))
         Directory.CreateDirectory(Path.Combine(sTemp, "root"))
@@ -72,7 +81,8 @@ Public Module TestSupport
 
     ''' <summary>
     ''' Hands the next form that opens to oAnswer, from a timer that runs inside the program's modal
-    ''' loop; the test checks what oAnswer saw once the program goes on.
+    ''' loop; the test checks what oAnswer saw once the program goes on. Armed for a dialog that
+    ''' should not come, it keeps a faulty program from waiting for ever.
     ''' </summary>
     Public Sub AnswerNextDialog(ByVal oAnswer As Action(Of Form))
         Dim lOpen As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList
@@ -88,6 +98,7 @@ Public Module TestSupport
                 Next
             End Sub
         oTimer.Start()
+        _lArmed.Add(oTimer)
     End Sub
 
     ''' <summary>
