@@ -72,6 +72,7 @@ Public Class ToolbarTests
         ' A saved photo ends the warning for that FOID.
         PressEnterInCropView()
         oToolbar.btnCapture.PerformClick()
+        AnswerNextMessage(DialogResult.OK, lMessages)
         oToolbar.btnNewFoid.PerformClick()
         Assert.Equal(2, lMessages.Count)
     End Sub
@@ -171,6 +172,25 @@ Public Class ToolbarTests
         Assert.Equal("W2\Oak Ave-S03", oToolbar.Text)
         Assert.Equal("W2\Oak Ave-S03", GetConfigSetting("MXACTIVEROAD"))
         Assert.True(Directory.Exists(Path.Combine(_sRoot, "Extraction Data Repository", "Wards", "W2", "Oak Ave-S03", "Export")))
+    End Sub
+
+    <Fact>
+    Public Sub QACheckActiveRoadPassesARoadAndWritesTheMarker()
+        SetConfigSetting("CHKFORCESNAPCAPTURE", "1")
+        Dim oToolbar As frmMainSnap = OpenToolbar()
+        Dim sFoid As String = Guid.NewGuid.ToString
+        File.WriteAllText(Path.Combine(_sExport, sFoid & ".jpg"), "photo")
+        WriteShapefile(_sExport, "Signs", {"KMATIC", sFoid & "/W1\Main St-S01", "PHOTO", sFoid & ".jpg"})
+
+        oToolbar.QACheckActiveRoadToolStripMenuItem.PerformClick()
+
+        Assert.Contains("  Count: 1 ALL OK", File.ReadAllLines(Path.Combine(_sExport, "QAreport.txt")))
+        Dim asMarker As String() = File.ReadAllLines(Path.Combine(_sExport, "QApassed-v2.mrk"))
+        Assert.EndsWith(", ValidFileCount=4", asMarker(0))
+        Assert.Equal({"-------", "Signs.SHP", "Signs.SHX", "Signs.DBF"}, asMarker.Skip(1))
+        Dim oQA As frmQA = Application.OpenForms.OfType(Of frmQA).Single
+        Assert.EndsWith("Analysis Complete: ALL OK" & Environment.NewLine, oQA.txtProgress.Text)
+        oQA.Close()
     End Sub
 
 End Class
