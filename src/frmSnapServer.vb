@@ -125,7 +125,7 @@ Public Class frmSnapServer
             If WantedMXField(sField) = False Then Continue For
 
             Dim sDataType As String = "character varying(99)"
-            If sField.EndsWith("DATE") Then sDataType = "Date"
+            If sField.EndsWith("date") Then sDataType = "Date"
 
             If sField = "geom" Then
                 sDataType = "geometry(Point)"
@@ -366,7 +366,7 @@ Public Class frmSnapServer
         Dim aMRK As String() = File.ReadAllLines(sQAFile)
         For Each sLine As String In aMRK
             If sLine.Contains(".") Then
-                Dim sFil As String = sFolder & "\export\" & sLine
+                Dim sFil As String = sFolder & "\Export\" & sLine
                 If GetFileLength(sFil) <= 0 Then
                     sResult = sResult & sLine & " missing\n"
                 End If
@@ -504,7 +504,7 @@ Public Class frmSnapServer
         SendEmail(_sAdminList, "K-Services - Road Processed", sDir & "\n\n" & sReport, "")
 
         If bUnZipped = True Then
-            ClearExportFolder(sDir & "\export")
+            ClearExportFolder(sDir & "\Export")
         End If
 
         'And finally once all done, update the QAfile date to signify we have done it
@@ -602,7 +602,7 @@ Public Class frmSnapServer
         Dim asList() As String = Directory.GetDirectories(sWardFolder & "\" & sWard)
         For Each sFolder As String In asList
             lstRoads.Items.Add(Path.GetFileNameWithoutExtension(sFolder))
-            CopyImagesToLibrary(sFolder & "\export")
+            CopyImagesToLibrary(sFolder & "\Export")
             pauseForSecs(0.01)
         Next
 
