@@ -225,7 +225,8 @@ Public Class frmSnapServer
 
         Directory.CreateDirectory(sDest)
 
-        Dim asList() As String = Directory.GetFiles(sSHPfolder, "*.JPG")
+        ' Matched without regard to case, as on Windows: the toolbar names its photos "<guid>.jpg".
+        Dim asList() As String = Directory.GetFiles(sSHPfolder).Where(Function(s) s.ToUpper Like "*.JPG").ToArray
         If asList.Count = 0 Then Exit Sub
 
         For Each sPhoto As String In asList
