@@ -39,7 +39,7 @@ Public Class frmQA
     Private Function GetFullFolderList(ByVal sFolder As String, ByVal sEXT As String) As String
         Dim sRes As String = ""
         ' Matched without regard to case, as on Windows: the toolbar names its photos "<guid>.jpg".
-        Dim sFiles As String() = System.IO.Directory.GetFiles(sFolder).Where(Function(s) s.ToUpper Like sEXT).ToArray
+        Dim sFiles As String() = pelritoUtils.MatchingFiles(sFolder, sEXT).ToArray
         For Each sFile As String In sFiles
             sRes = sRes & System.IO.Path.GetFileName(sFile) & Environment.NewLine
         Next

@@ -226,7 +226,7 @@ Public Class frmSnapServer
         Directory.CreateDirectory(sDest)
 
         ' Matched without regard to case, as on Windows: the toolbar names its photos "<guid>.jpg".
-        Dim asList() As String = Directory.GetFiles(sSHPfolder).Where(Function(s) s.ToUpper Like "*.JPG").ToArray
+        Dim asList() As String = pelritoUtils.MatchingFiles(sSHPfolder, "*.JPG").ToArray
         If asList.Count = 0 Then Exit Sub
 
         For Each sPhoto As String In asList

@@ -177,7 +177,7 @@ Public Module pelritoUtils
     ''' <summary>
     ''' The files of sFolder whose names fit sPattern, without regard to case as on Windows.
     ''' </summary>
-    Private Function MatchingFiles(ByVal sFolder As String, ByVal sPattern As String) As List(Of String)
+    Public Function MatchingFiles(ByVal sFolder As String, ByVal sPattern As String) As List(Of String)
         Dim lFiles As New List(Of String)
         If Directory.Exists(sFolder) = False Then Return lFiles
         For Each sFile As String In Directory.GetFiles(sFolder)
