@@ -162,7 +162,8 @@ Public Class frmQA
             Exit Sub
         End If
         ' A folder with no SHP files gives zero errors and still gets the pass marker.
-        Dim sFiles As String() = System.IO.Directory.GetFiles(sFolder, "*.SHP")
+        ' Matched without regard to case, as on Windows: GIS tools write "<name>.shp".
+        Dim sFiles As String() = pelritoUtils.MatchingFiles(sFolder, "*.SHP").ToArray
         Dim SHPtoJFL As JFLtoSHP = New JFLtoSHP
         Dim iTotalErrors As Integer = 0
         Dim bReqAllPhotos As Boolean = True

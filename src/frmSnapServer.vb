@@ -495,7 +495,8 @@ Public Class frmSnapServer
 
         'Now convert each SHP file to a JFL file
         Dim asList() As String
-        asList = Directory.GetFiles(sDir & "\Export", "*.SHP")
+        ' Matched without regard to case, as on Windows: GIS tools write "<name>.shp".
+        asList = pelritoUtils.MatchingFiles(sDir & "\Export", "*.SHP").ToArray
         For Each sSHP As String In asList
             AddToReportListBox("   CONVERT: " & Path.GetFileNameWithoutExtension(sSHP))
             ProcessSingleFeature(sSHP, sStreet)

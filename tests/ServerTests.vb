@@ -103,7 +103,7 @@ Public Class ServerTests
     <Fact>
     Public Sub RoadsWithoutTheMarkersFilesOrMarkerAreNotProcessed()
         Dim sExport As String = CheckedRoad("W1", "Main St-S01", Nothing)
-        File.Delete(Path.Combine(sExport, "Signs.DBF"))
+        File.Delete(Path.Combine(sExport, "Signs.dbf"))
         ' An old marker is one JSON line that shows require(count=x).
         Dim sOld As String = CheckedRoad("W1", "Oak Ave-S03", Nothing)
         File.WriteAllText(Path.Combine(sOld, "QApassed-v2.mrk"), "{""note"":""require(count=9) on the map""}")
@@ -119,7 +119,7 @@ Public Class ServerTests
         Assert.False(File.Exists(Path.Combine(sExport, "QApassed-v2.BAK")))
         ' The e-mail names the files of the marker that are missing.
         Dim oReason As Reflection.MethodInfo = GetType(frmSnapServer).GetMethod("AddNotReadyReason", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-        Assert.Equal("3 current files is less than 4 required files\nSigns.DBF missing\n",
+        Assert.Equal("3 current files is less than 4 required files\nSigns.dbf missing\n",
                      oReason.Invoke(oServer, {Path.Combine(sExport, "QApassed-v2.mrk"), 3, 4, Path.GetDirectoryName(sExport)}))
     End Sub
 
@@ -142,7 +142,7 @@ Public Class ServerTests
         Assert.Equal({"QApassed-v2.BAK", "QApassed-v2.mrk", "QAreport.txt"}, Directory.GetFiles(sExport).Select(Function(s) Path.GetFileName(s)).OrderBy(Function(s) s))
         Assert.True(File.Exists(Path.Combine(sRoadFolder, "package.bak")))
         Assert.True(File.Exists(Path.Combine(_sQueue, "Elm Rd-S04-Signs.JFL")))
-        Assert.True(File.Exists(Path.Combine(sCopied, "Signs.SHP")))
+        Assert.True(File.Exists(Path.Combine(sCopied, "Signs.shp")))
     End Sub
 
     <Fact>

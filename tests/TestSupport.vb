@@ -41,7 +41,7 @@ Public Module TestSupport
     End Function
 
     ''' <summary>
-    ''' Writes NAME.SHP, .SHX and .DBF (the forms look for "*.SHP"), a point per row; each row is
+    ''' Writes name.shp, .shx and .dbf, in lower case as GIS tools write them, a point per row; each row is
     ''' field names and values in turn.
     ''' </summary>
     Public Sub WriteShapefile(ByVal sFolder As String, ByVal sName As String, ByVal ParamArray aRows As String()())
@@ -55,9 +55,6 @@ Public Module TestSupport
         Next
         Dim sBase As String = Path.Combine(sFolder, sName)
         Shapefile.WriteAllFeatures(lFeatures, sBase & ".shp")
-        For Each sExt As String In {".shp", ".shx", ".dbf"}
-            File.Move(sBase & sExt, sBase & sExt.ToUpper)
-        Next
         File.Delete(sBase & ".cpg")
     End Sub
 

@@ -187,7 +187,7 @@ Public Class ToolbarTests
         Assert.Contains("  Count: 1 ALL OK", File.ReadAllLines(Path.Combine(_sExport, "QAreport.txt")))
         Dim asMarker As String() = File.ReadAllLines(Path.Combine(_sExport, "QApassed-v2.mrk"))
         Assert.EndsWith(", ValidFileCount=4", asMarker(0))
-        Assert.Equal({"-------", "Signs.SHP", "Signs.SHX", "Signs.DBF", sFoid & ".jpg"}, asMarker.Skip(1))
+        Assert.Equal({"-------", "Signs.shp", "Signs.shx", "Signs.dbf", sFoid & ".jpg"}, asMarker.Skip(1))
         Dim oQA As frmQA = Application.OpenForms.OfType(Of frmQA).Single
         Assert.EndsWith("Analysis Complete: ALL OK" & Environment.NewLine, oQA.txtProgress.Text)
         oQA.Close()
