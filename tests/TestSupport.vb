@@ -41,8 +41,8 @@ Public Module TestSupport
     End Function
 
     ''' <summary>
-    ''' Writes name.shp, .shx and .dbf, in lower case as GIS tools write them, a point per row; each row is
-    ''' field names and values in turn.
+    ''' Writes name.shp, .shx and .dbf, in lower case as GIS tools write them, a point per row;
+    ''' each row is field names and values in turn.
     ''' </summary>
     Public Sub WriteShapefile(ByVal sFolder As String, ByVal sName As String, ByVal ParamArray aRows As String()())
         Dim lFeatures As New List(Of IFeature)
