@@ -336,7 +336,7 @@ Public Class frmSnapServer
             End If
 
             Dim oSmtp As New SmtpClient("mail.tracking.example", 587)
-            oSmtp.EnableSsl = False
+            oSmtp.EnableSsl = True
             oSmtp.UseDefaultCredentials = False
             oSmtp.Credentials = New NetworkCredential("info@tracking.example", "<SMTP_PASSWORD>")
             oSmtp.DeliveryMethod = SmtpDeliveryMethod.Network
