@@ -31,7 +31,7 @@ Public Class frmMainSnap
     _sRootPhotoFolder = GetConfigSetting("MXACTIVEPHOTOFOLDER") & "\Extraction Data Repository\Wards"
     _sJPGRes = GetConfigSetting("MXCAPRES")
 
-    If _sRootPhotoFolder = "" Then
+    If _sRootFolder = "" Then
       _sRootPhotoFolder = GetMyDaldarixDesktopImageLibraryFolder()
     End If
     If _sActiveRoad = "" Then

@@ -141,6 +141,16 @@ Public Class ToolbarTests
         Assert.Equal(_sRoot & "\Files - SHP", Clipboard.GetText())
         oToolbar.PathToActiveRoadExportFolderToolStripMenuItem.PerformClick()
         Assert.Equal(sRoad & "\Export", Clipboard.GetText())
+
+        ' With no root folder set, the road's folders fall back to the desktop image library.
+        SetConfigSetting("MXACTIVEPHOTOFOLDER", "")
+        AnswerNextDialog(Sub(oSetup)
+                             AnswerNextMessage(DialogResult.OK, New List(Of String))
+                             oSetup.Close()
+                         End Sub)
+        oToolbar.SetupToolStripMenuItem.PerformClick()
+        oToolbar.ToolStripMenuItem2.PerformClick()
+        Assert.Equal(GetMyDaldarixDesktopImageLibraryFolder() & "\W1\Main St-S01", Clipboard.GetText())
     End Sub
 
     <Fact>
