@@ -39,7 +39,7 @@ Public Class frmOptions
         Dim sWardsFolders() As String
         sWardsFolders = System.IO.Directory.GetDirectories(sWardFolder)
         For Each wf As String In sWardsFolders
-            cboWard.Items.Add(System.IO.Path.GetFileNameWithoutExtension(wf))
+            cboWard.Items.Add(System.IO.Path.GetFileName(wf))
         Next
     End Sub
 
@@ -61,7 +61,7 @@ Public Class frmOptions
         Dim sRoadFolders() As String
         sRoadFolders = System.IO.Directory.GetDirectories(sWardFolder & "\" & sWard)
         For Each rf As String In sRoadFolders
-            cboRoadName.Items.Add(System.IO.Path.GetFileNameWithoutExtension(rf))
+            cboRoadName.Items.Add(System.IO.Path.GetFileName(rf))
         Next
     End Sub
 

@@ -37,7 +37,7 @@ Public Class frmSnapServer
         lstWards.Tag = sWardFolder
         Dim asList() As String = Directory.GetDirectories(sWardFolder)
         For Each sFolder As String In asList
-            lstWards.Items.Add(Path.GetFileNameWithoutExtension(sFolder))
+            lstWards.Items.Add(Path.GetFileName(sFolder))
         Next
 
     End Sub
@@ -246,7 +246,7 @@ Public Class frmSnapServer
         Dim sReport As String = ""
 
         Dim sFile As String = sDir & "\Export\QAreport.txt"
-        Dim sStreet As String = Path.GetFileNameWithoutExtension(sDir)
+        Dim sStreet As String = Path.GetFileName(sDir)
         AppendSituationReport("  " & sStreet)
         AppendSituationReport("  LastStatus:" & sStatus)
 
@@ -490,7 +490,7 @@ Public Class frmSnapServer
         End If
 
         'OK - now we can process it
-        Dim sStreet As String = Path.GetFileNameWithoutExtension(sDir)
+        Dim sStreet As String = Path.GetFileName(sDir)
         AddToReportListBox(sStreet)
 
         'Now convert each SHP file to a JFL file
@@ -525,7 +525,7 @@ Public Class frmSnapServer
         Dim asList() As String = Directory.GetDirectories(sWardFolder & "\" & sWard)
         AppendSituationReport("Ward " & sWard)
         For Each sFolder As String In asList
-            lstRoads.Items.Add(Path.GetFileNameWithoutExtension(sFolder))
+            lstRoads.Items.Add(Path.GetFileName(sFolder))
             ProcessSingleRoad(sFolder)
             pauseForSecs(0.01)
         Next
@@ -603,7 +603,7 @@ Public Class frmSnapServer
 
         Dim asList() As String = Directory.GetDirectories(sWardFolder & "\" & sWard)
         For Each sFolder As String In asList
-            lstRoads.Items.Add(Path.GetFileNameWithoutExtension(sFolder))
+            lstRoads.Items.Add(Path.GetFileName(sFolder))
             CopyImagesToLibrary(sFolder & "\Export")
             pauseForSecs(0.01)
         Next

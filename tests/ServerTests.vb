@@ -75,6 +75,8 @@ Public Class ServerTests
     Public Sub RunAllWardsQueuesAReadyRoadForImportThenFindsItUpToDate()
         Dim sFoid As String = Nothing
         Dim sExport As String = CheckedRoad("W1", "Main St-S01", sFoid)
+        ' A ward and a road whose names hold a period are run and queued under their whole names.
+        CheckedRoad("W.2", "St. Mary Rd-S06", Nothing)
         Dim oServer As frmSnapServer = OpenServer(True)
         Dim lMessages As New List(Of String)
 
@@ -96,6 +98,7 @@ Public Class ServerTests
         Assert.True(File.Exists(Path.Combine(_sLibrary, sFoid & ".jpg")))
         Assert.Equal(File.ReadAllText(Path.Combine(sExport, "QApassed-v2.mrk")), File.ReadAllText(Path.Combine(sExport, "QApassed-v2.BAK")))
         Assert.Contains("  LastStatus:Processed", File.ReadAllLines(Path.Combine(_sRoot, "CurrentSituationReport.txt")))
+        Assert.True(File.Exists(Path.Combine(_sQueue, "St. Mary Rd-S06-Signs.JFL")))
 
         Assert.Contains("   UPTODATE", RunWard("W1"))
     End Sub

@@ -157,6 +157,9 @@ Public Class ToolbarTests
     Public Sub SetupListsWardsAndRoadsAndSavesTheActiveRoad()
         ExportFolder(_sRoot, "W2", "Oak Ave-S03")
         ExportFolder(_sRoot, "W2", "Elm Rd-S04")
+        ' Folder names that hold a period are listed whole.
+        ExportFolder(_sRoot, "W2", "St. Mary Rd-S06")
+        ExportFolder(_sRoot, "W3.1", "High Rd-S07")
         SetConfigSetting("MXACTIVEWARD", "W1")
         SetConfigSetting("MXACTIVEROADNAME", "Main St-S01")
         SetConfigSetting("MXUSER", "surveyor 7")
@@ -177,8 +180,8 @@ Public Class ToolbarTests
                          End Sub)
         oToolbar.SetupToolStripMenuItem.PerformClick()
 
-        Assert.Equal("surveyor 7|" & _sRoot & "|W1,W2|W1|Main St-S01", sShown)
-        Assert.Equal("Elm Rd-S04,Oak Ave-S03", sW2Roads)
+        Assert.Equal("surveyor 7|" & _sRoot & "|W1,W2,W3.1|W1|Main St-S01", sShown)
+        Assert.Equal("Elm Rd-S04,Oak Ave-S03,St. Mary Rd-S06", sW2Roads)
         Assert.Equal("W2\Oak Ave-S03", oToolbar.Text)
         Assert.Equal("W2\Oak Ave-S03", GetConfigSetting("MXACTIVEROAD"))
         Assert.True(Directory.Exists(Path.Combine(_sRoot, "Extraction Data Repository", "Wards", "W2", "Oak Ave-S03", "Export")))
