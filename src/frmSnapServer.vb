@@ -310,7 +310,7 @@ Public Class frmSnapServer
         Dim oStream As New StreamReader(sFile)
         sResult = oStream.ReadLine
         oStream.Close()
-        Return sResult
+        Return If(sResult, "")
 
     End Function
 

@@ -111,6 +111,8 @@ Public Class ServerTests
         Dim sOld As String = CheckedRoad("W1", "Oak Ave-S03", Nothing)
         File.WriteAllText(Path.Combine(sOld, "QApassed-v2.mrk"), "{""note"":""require(count=9) on the map""}")
         ExportFolder(_sRoot, "W1", "No Marker-S05")
+        Dim sEmpty As String = CheckedRoad("W1", "Elm Rd-S04", Nothing)
+        File.WriteAllText(Path.Combine(sEmpty, "QApassed-v2.mrk"), "")
         Dim oServer As frmSnapServer = OpenServer(True)
 
         Dim lReport As List(Of String) = RunWard("W1")
@@ -118,6 +120,7 @@ Public Class ServerTests
         Assert.Contains("   NOT READY 3<4", lReport)
         Assert.Contains("   NOT READY 4<9", lReport)
         Assert.Contains("   NO QA", lReport)
+        Assert.Contains("   NO TARGET COUNT", lReport)
         Assert.False(Directory.Exists(_sQueue))
         Assert.False(File.Exists(Path.Combine(sExport, "QApassed-v2.BAK")))
         ' The e-mail names the files of the marker that are missing.
