@@ -269,14 +269,14 @@ Public Class frmMainSnap
   End Sub
 
 
-  Private Declare Function GetAsyncKeyState Lib "user32" (ByVal vkey As Long) As Integer
+  Private Declare Function GetAsyncKeyState Lib "user32" (ByVal vkey As Integer) As Integer
   Private Declare Function GetActiveWindow Lib "user32" () As IntPtr
   Private Declare Function BringWindowToTop Lib "user32" (hWnd As IntPtr) As Boolean
-  Private Declare Function AttachThreadInput Lib "user32" (ByVal idAttach As Long, ByVal idAttachTo As Long, ByVal fAttach As Long) As Long
-  Private Declare Function GetForegroundWindow Lib "user32" () As Long
-  Private Declare Function GetFocus Lib "user32" () As Long
-  Private Declare Function GetWindowThreadProcessId Lib "user32" (ByVal hwnd As Long, ByVal lpdwProcessId As Long) As Long
-  Private Declare Function GetCurrentThreadId Lib "kernel32" () As Long
+  Private Declare Function AttachThreadInput Lib "user32" (ByVal idAttach As Integer, ByVal idAttachTo As Integer, ByVal fAttach As Integer) As Integer
+  Private Declare Function GetForegroundWindow Lib "user32" () As IntPtr
+  Private Declare Function GetFocus Lib "user32" () As IntPtr
+  Private Declare Function GetWindowThreadProcessId Lib "user32" (ByVal hwnd As IntPtr, ByVal lpdwProcessId As IntPtr) As Integer
+  Private Declare Function GetCurrentThreadId Lib "kernel32" () As Integer
 
   Private Function myGetActiveControl() As Long
     Dim iWindow As Long

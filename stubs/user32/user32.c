@@ -18,7 +18,7 @@ static int is_down(const char keys[32], KeySym sym)
 }
 
 /* Bit 0x8000 while the key is down: VK_SHIFT (16), VK_CONTROL (17) and the letters 'A' to 'Z'. */
-int GetAsyncKeyState(long vkey)
+int GetAsyncKeyState(int vkey)
 {
     char keys[32];
     int down = 0;
