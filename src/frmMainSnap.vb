@@ -60,11 +60,13 @@ Public Class frmMainSnap
     Dim g As Graphics = Graphics.FromImage(myImage)
 
     g.CopyFromScreen(New Point(0, 0), New Point(0, 0), imageSize)
+    g.Dispose()
 
     Try
       myImage.Save(sFile, System.Drawing.Imaging.ImageFormat.Bmp)
     Catch
     End Try
+    myImage.Dispose()
   End Sub
 
   Private Sub StartCapture(sJPG As String)

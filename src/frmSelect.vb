@@ -48,6 +48,7 @@ Public Class frmSelect
         Using oJPG As IO.Stream = IO.File.Create(_sSaveJPG)
             b.Save(oJPG, Imaging.ImageFormat.Jpeg)
         End Using
+        b.Dispose()
 
         CleanFormClose()
     End Sub
@@ -98,6 +99,7 @@ Public Class frmSelect
         g.FillRectangle(brush, New Rectangle(myRect.Left + myRect.Width, 0, _bmp.Width, _bmp.Height))
         g.FillRectangle(brush, New Rectangle(myRect.Left, 0, myRect.Width, myRect.Top))
         g.FillRectangle(brush, New Rectangle(myRect.Left, myRect.Top + myRect.Height, myRect.Width, _bmp.Height))
+        brush.Dispose()
 
     End Sub
     Private Sub pic_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pic.Paint

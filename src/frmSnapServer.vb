@@ -395,6 +395,7 @@ Public Class frmSnapServer
                     Entry.Extract(sFolder, ExtractExistingFileAction.OverwriteSilently)
                 End If
             Next
+            oZIP.Dispose()
             oZIP = Nothing
         Catch ex As Exception
             Return False
