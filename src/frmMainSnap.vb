@@ -312,6 +312,8 @@ indirect:
     Dim bF As Boolean
     Dim bS As Boolean
     If bCtrl And bShift Then
+      ' Stopped while a hotkey's dialogs are open, so that a new press cannot run them again inside.
+      timerHotKey.Enabled = False
       bF = ((GetAsyncKeyState(Keys.F) And &H8000) <> 0)
       bS = ((GetAsyncKeyState(Keys.S) And &H8000) <> 0)
       ' F is tested before S and sets the latch, so if both are down in the same tick only a new
@@ -333,6 +335,7 @@ indirect:
           BringWindowToTop(_iActiveHandle)
         End If
       End If
+      timerHotKey.Enabled = True
     Else
       _bHotKeyDown = False
     End If
