@@ -121,7 +121,7 @@ Public Class frmSnapServer
         lsLines.Add("gid serial NOT NULL,")
 
         For Each sField As String In lsFields
-            If sField.StartsWith("_") Then sField = sField.Replace("_", "")
+            If sField.StartsWith("_") Then sField = sField.Substring(1)
             If WantedMXField(sField) = False Then Continue For
 
             Dim sDataType As String = "character varying(99)"
