@@ -27,14 +27,14 @@ Partial Class frmMainSnap
     Me.btnCapture = New System.Windows.Forms.Button()
     Me.lnkConfig = New System.Windows.Forms.LinkLabel()
     Me.btnNewFoid = New System.Windows.Forms.Button()
-    Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
+    Me.timerClearFoid = New System.Windows.Forms.Timer(Me.components)
     Me.myNotifyIcon = New System.Windows.Forms.NotifyIcon(Me.components)
-    Me.Button1 = New System.Windows.Forms.Button()
-    Me.Button2 = New System.Windows.Forms.Button()
+    Me.btnPathManagement = New System.Windows.Forms.Button()
+    Me.btnSetup = New System.Windows.Forms.Button()
     Me.MyContextMenu = New System.Windows.Forms.ContextMenuStrip(Me.components)
-    Me.ToolStripMenuItem2 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolStripMenuItem3 = New System.Windows.Forms.ToolStripMenuItem()
+    Me.PathToActiveRoadCentreLineToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.PathToL3DTemplatesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.PathToSupplementarySHPsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
     Me.PathToActiveRoadExportFolderToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
     Me.QACheckActiveRoadToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
     Me.SetupToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -80,9 +80,9 @@ Partial Class frmMainSnap
     Me.btnNewFoid.Text = "Generate New FOID"
     Me.btnNewFoid.UseVisualStyleBackColor = False
     '
-    'Timer1
+    'timerClearFoid
     '
-    Me.Timer1.Interval = 5000
+    Me.timerClearFoid.Interval = 5000
     '
     'myNotifyIcon
     '
@@ -90,56 +90,56 @@ Partial Class frmMainSnap
     Me.myNotifyIcon.Text = "myNotifyIcon"
     Me.myNotifyIcon.Visible = True
     '
-    'Button1
+    'btnPathManagement
     '
-    Me.Button1.BackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer))
-    Me.Button1.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-    Me.Button1.Location = New System.Drawing.Point(207, 2)
-    Me.Button1.Name = "Button1"
-    Me.Button1.RightToLeft = System.Windows.Forms.RightToLeft.No
-    Me.Button1.Size = New System.Drawing.Size(99, 48)
-    Me.Button1.TabIndex = 4
-    Me.Button1.Text = "Path Management"
-    Me.Button1.UseVisualStyleBackColor = False
+    Me.btnPathManagement.BackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer))
+    Me.btnPathManagement.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+    Me.btnPathManagement.Location = New System.Drawing.Point(207, 2)
+    Me.btnPathManagement.Name = "btnPathManagement"
+    Me.btnPathManagement.RightToLeft = System.Windows.Forms.RightToLeft.No
+    Me.btnPathManagement.Size = New System.Drawing.Size(99, 48)
+    Me.btnPathManagement.TabIndex = 4
+    Me.btnPathManagement.Text = "Path Management"
+    Me.btnPathManagement.UseVisualStyleBackColor = False
     '
-    'Button2
+    'btnSetup
     '
-    Me.Button2.BackColor = System.Drawing.Color.LightGray
-    Me.Button2.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-    Me.Button2.Location = New System.Drawing.Point(325, 58)
-    Me.Button2.Name = "Button2"
-    Me.Button2.RightToLeft = System.Windows.Forms.RightToLeft.No
-    Me.Button2.Size = New System.Drawing.Size(46, 48)
-    Me.Button2.TabIndex = 5
-    Me.Button2.Text = "Setup"
-    Me.Button2.UseVisualStyleBackColor = False
-    Me.Button2.Visible = False
+    Me.btnSetup.BackColor = System.Drawing.Color.LightGray
+    Me.btnSetup.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+    Me.btnSetup.Location = New System.Drawing.Point(325, 58)
+    Me.btnSetup.Name = "btnSetup"
+    Me.btnSetup.RightToLeft = System.Windows.Forms.RightToLeft.No
+    Me.btnSetup.Size = New System.Drawing.Size(46, 48)
+    Me.btnSetup.TabIndex = 5
+    Me.btnSetup.Text = "Setup"
+    Me.btnSetup.UseVisualStyleBackColor = False
+    Me.btnSetup.Visible = False
     '
     'MyContextMenu
     '
-    Me.MyContextMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem2, Me.ToolStripMenuItem1, Me.ToolStripMenuItem3, Me.PathToActiveRoadExportFolderToolStripMenuItem, Me.QACheckActiveRoadToolStripMenuItem, Me.SetupToolStripMenuItem})
+    Me.MyContextMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PathToActiveRoadCentreLineToolStripMenuItem, Me.PathToL3DTemplatesToolStripMenuItem, Me.PathToSupplementarySHPsToolStripMenuItem, Me.PathToActiveRoadExportFolderToolStripMenuItem, Me.QACheckActiveRoadToolStripMenuItem, Me.SetupToolStripMenuItem})
     Me.MyContextMenu.Name = "MyContextMenu"
     Me.MyContextMenu.ShowImageMargin = False
     Me.MyContextMenu.ShowItemToolTips = False
     Me.MyContextMenu.Size = New System.Drawing.Size(226, 136)
     '
-    'ToolStripMenuItem2
+    'PathToActiveRoadCentreLineToolStripMenuItem
     '
-    Me.ToolStripMenuItem2.Name = "ToolStripMenuItem2"
-    Me.ToolStripMenuItem2.Size = New System.Drawing.Size(225, 22)
-    Me.ToolStripMenuItem2.Text = "Path to Active Road Centre Line"
+    Me.PathToActiveRoadCentreLineToolStripMenuItem.Name = "PathToActiveRoadCentreLineToolStripMenuItem"
+    Me.PathToActiveRoadCentreLineToolStripMenuItem.Size = New System.Drawing.Size(225, 22)
+    Me.PathToActiveRoadCentreLineToolStripMenuItem.Text = "Path to Active Road Centre Line"
     '
-    'ToolStripMenuItem1
+    'PathToL3DTemplatesToolStripMenuItem
     '
-    Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
-    Me.ToolStripMenuItem1.Size = New System.Drawing.Size(225, 22)
-    Me.ToolStripMenuItem1.Text = "Path to L3D Templates "
+    Me.PathToL3DTemplatesToolStripMenuItem.Name = "PathToL3DTemplatesToolStripMenuItem"
+    Me.PathToL3DTemplatesToolStripMenuItem.Size = New System.Drawing.Size(225, 22)
+    Me.PathToL3DTemplatesToolStripMenuItem.Text = "Path to L3D Templates "
     '
-    'ToolStripMenuItem3
+    'PathToSupplementarySHPsToolStripMenuItem
     '
-    Me.ToolStripMenuItem3.Name = "ToolStripMenuItem3"
-    Me.ToolStripMenuItem3.Size = New System.Drawing.Size(225, 22)
-    Me.ToolStripMenuItem3.Text = "Path To Supplementry SHPs"
+    Me.PathToSupplementarySHPsToolStripMenuItem.Name = "PathToSupplementarySHPsToolStripMenuItem"
+    Me.PathToSupplementarySHPsToolStripMenuItem.Size = New System.Drawing.Size(225, 22)
+    Me.PathToSupplementarySHPsToolStripMenuItem.Text = "Path To Supplementry SHPs"
     '
     'PathToActiveRoadExportFolderToolStripMenuItem
     '
@@ -183,9 +183,9 @@ Partial Class frmMainSnap
     Me.BackColor = System.Drawing.Color.Gray
     Me.ClientSize = New System.Drawing.Size(311, 68)
     Me.Controls.Add(Me.Label1)
-    Me.Controls.Add(Me.Button1)
+    Me.Controls.Add(Me.btnPathManagement)
     Me.Controls.Add(Me.btnNewFoid)
-    Me.Controls.Add(Me.Button2)
+    Me.Controls.Add(Me.btnSetup)
     Me.Controls.Add(Me.lnkConfig)
     Me.Controls.Add(Me.btnCapture)
     Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
@@ -201,14 +201,14 @@ Partial Class frmMainSnap
   Friend WithEvents btnCapture As System.Windows.Forms.Button
   Friend WithEvents lnkConfig As System.Windows.Forms.LinkLabel
   Friend WithEvents btnNewFoid As System.Windows.Forms.Button
-  Friend WithEvents Timer1 As System.Windows.Forms.Timer
+  Friend WithEvents timerClearFoid As System.Windows.Forms.Timer
   Friend WithEvents myNotifyIcon As System.Windows.Forms.NotifyIcon
-  Friend WithEvents Button1 As System.Windows.Forms.Button
-  Friend WithEvents Button2 As System.Windows.Forms.Button
+  Friend WithEvents btnPathManagement As System.Windows.Forms.Button
+  Friend WithEvents btnSetup As System.Windows.Forms.Button
   Friend WithEvents MyContextMenu As System.Windows.Forms.ContextMenuStrip
-  Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
-  Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
-  Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+  Friend WithEvents PathToL3DTemplatesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+  Friend WithEvents PathToActiveRoadCentreLineToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+  Friend WithEvents PathToSupplementarySHPsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
   Friend WithEvents SetupToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
   Friend WithEvents timerHotKey As System.Windows.Forms.Timer
   Friend WithEvents PathToActiveRoadExportFolderToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

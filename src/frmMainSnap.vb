@@ -120,9 +120,9 @@ Public Class frmMainSnap
     End If
     Dim sOnlyName As String = Path.GetFileName(sFullFileName)
     btnNewFoid.Text = "Generate New FOID"
-    ' Stopping Timer1 here keeps its pending clear from wiping the file name placed on the
-    ' clipboard below.
-    Timer1.Enabled = False
+    ' Stopping timerClearFoid here keeps its pending clear from wiping the file name placed on
+    ' the clipboard below.
+    timerClearFoid.Enabled = False
 
     Clipboard.Clear()
     Clipboard.SetText(sOnlyName)
@@ -132,7 +132,7 @@ Public Class frmMainSnap
 
   End Function
 
-  Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnCapture.Click
+  Private Sub btnCapture_Click(sender As Object, e As EventArgs) Handles btnCapture.Click
     StartFullScreenCapRoutine()
   End Sub
 
@@ -155,7 +155,7 @@ Public Class frmMainSnap
 
   End Function
 
-  Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+  Private Sub frmMainSnap_Load(sender As Object, e As EventArgs) Handles MyBase.Load
     Try
       ' Docks the toolbar at the bottom-left of the primary screen's working area.
       Me.Top = Screen.PrimaryScreen.WorkingArea.Height - Me.Height
@@ -223,10 +223,10 @@ Public Class frmMainSnap
     _sNextFoid = foid.ToString
     btnNewFoid.Text = _sNextFoid
     Clipboard.Clear()
-    ' The clipboard gets "<guid>/<road>"; Timer1 clears it and resets the button after its 5000 ms
-    ' interval.
+    ' The clipboard gets "<guid>/<road>"; timerClearFoid clears it and resets the button after
+    ' its 5000 ms interval.
     Clipboard.SetText(_sNextFoid & "/" & _sActiveRoad)
-    Timer1.Enabled = True
+    timerClearFoid.Enabled = True
     _bSnapTaken = False
 
   End Sub
@@ -234,33 +234,33 @@ Public Class frmMainSnap
     StartFullNewFoidRoutine()
   End Sub
 
-  Private Sub Timer1_Tick(sender As System.Object, e As System.EventArgs) Handles Timer1.Tick
+  Private Sub timerClearFoid_Tick(sender As System.Object, e As System.EventArgs) Handles timerClearFoid.Tick
     Clipboard.Clear()
     btnNewFoid.Text = "Generate New FOID"
-    Timer1.Enabled = False
+    timerClearFoid.Enabled = False
   End Sub
 
-  Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles Button2.Click
+  Private Sub btnSetup_Click(sender As System.Object, e As System.EventArgs) Handles btnSetup.Click
     ShowSetup()
   End Sub
 
-  Private Sub Button1_Click_1(sender As System.Object, e As System.EventArgs) Handles Button1.Click
-    MyContextMenu.Show(Button1, New Point(0, -70))
+  Private Sub btnPathManagement_Click(sender As System.Object, e As System.EventArgs) Handles btnPathManagement.Click
+    MyContextMenu.Show(btnPathManagement, New Point(0, -70))
   End Sub
 
-  Private Sub ToolStripMenuItem2_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripMenuItem2.Click
+  Private Sub PathToActiveRoadCentreLineToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles PathToActiveRoadCentreLineToolStripMenuItem.Click
     Dim fileLine As String = _sRootPhotoFolder & "\" & _sActiveRoad
     Clipboard.SetText(fileLine)
     ShowBallon(Me.myNotifyIcon, "Clipboard Copy", _sRootPhotoFolder & "\" & _sActiveRoad)
   End Sub
 
-  Private Sub ToolStripMenuItem1_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripMenuItem1.Click
+  Private Sub PathToL3DTemplatesToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles PathToL3DTemplatesToolStripMenuItem.Click
     Dim fileLine As String = _sRootFolder & "\Files - L3D"
     Clipboard.SetText(fileLine)
     ShowBallon(Me.myNotifyIcon, "Clipboard Copy", fileLine)
   End Sub
 
-  Private Sub ToolStripMenuItem3_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripMenuItem3.Click
+  Private Sub PathToSupplementarySHPsToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles PathToSupplementarySHPsToolStripMenuItem.Click
     Dim fileLine As String = _sRootFolder & "\Files - SHP"
     Clipboard.SetText(fileLine)
     ShowBallon(Me.myNotifyIcon, "Clipboard Copy", fileLine)

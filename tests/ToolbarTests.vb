@@ -133,11 +133,11 @@ Public Class ToolbarTests
         Dim oToolbar As frmMainSnap = OpenToolbar()
         Dim sRoad As String = _sRoot & "\Extraction Data Repository\Wards\W1\Main St-S01"
 
-        oToolbar.ToolStripMenuItem2.PerformClick()
+        oToolbar.PathToActiveRoadCentreLineToolStripMenuItem.PerformClick()
         Assert.Equal(sRoad, Clipboard.GetText())
-        oToolbar.ToolStripMenuItem1.PerformClick()
+        oToolbar.PathToL3DTemplatesToolStripMenuItem.PerformClick()
         Assert.Equal(_sRoot & "\Files - L3D", Clipboard.GetText())
-        oToolbar.ToolStripMenuItem3.PerformClick()
+        oToolbar.PathToSupplementarySHPsToolStripMenuItem.PerformClick()
         Assert.Equal(_sRoot & "\Files - SHP", Clipboard.GetText())
         oToolbar.PathToActiveRoadExportFolderToolStripMenuItem.PerformClick()
         Assert.Equal(sRoad & "\Export", Clipboard.GetText())
@@ -149,7 +149,7 @@ Public Class ToolbarTests
                              oSetup.Close()
                          End Sub)
         oToolbar.SetupToolStripMenuItem.PerformClick()
-        oToolbar.ToolStripMenuItem2.PerformClick()
+        oToolbar.PathToActiveRoadCentreLineToolStripMenuItem.PerformClick()
         Assert.Equal(GetMyDaldarixDesktopImageLibraryFolder() & "\W1\Main St-S01", Clipboard.GetText())
     End Sub
 
