@@ -25,10 +25,10 @@ Partial Class frmSnapServer
         Me.components = New System.ComponentModel.Container()
         Me.lstWards = New System.Windows.Forms.ListBox()
         Me.lstRoads = New System.Windows.Forms.ListBox()
-        Me.LinkLabel1 = New System.Windows.Forms.LinkLabel()
+        Me.lnkRunAll = New System.Windows.Forms.LinkLabel()
         Me.lstProcessing = New System.Windows.Forms.ListBox()
-        Me.LinkLabel2 = New System.Windows.Forms.LinkLabel()
-        Me.LinkLabel3 = New System.Windows.Forms.LinkLabel()
+        Me.lnkSetup = New System.Windows.Forms.LinkLabel()
+        Me.lnkRunSingleWard = New System.Windows.Forms.LinkLabel()
         Me.lnkCopyPhotos = New System.Windows.Forms.LinkLabel()
         Me.TimerAutorun = New System.Windows.Forms.Timer(Me.components)
         Me.lnkAbortAuto = New System.Windows.Forms.LinkLabel()
@@ -56,15 +56,15 @@ Partial Class frmSnapServer
         Me.lstRoads.Size = New System.Drawing.Size(329, 329)
         Me.lstRoads.TabIndex = 1
         '
-        'LinkLabel1
+        'lnkRunAll
         '
-        Me.LinkLabel1.AutoSize = True
-        Me.LinkLabel1.Location = New System.Drawing.Point(116, 367)
-        Me.LinkLabel1.Name = "LinkLabel1"
-        Me.LinkLabel1.Size = New System.Drawing.Size(83, 13)
-        Me.LinkLabel1.TabIndex = 2
-        Me.LinkLabel1.TabStop = True
-        Me.LinkLabel1.Text = "Run ALL Wards"
+        Me.lnkRunAll.AutoSize = True
+        Me.lnkRunAll.Location = New System.Drawing.Point(116, 367)
+        Me.lnkRunAll.Name = "lnkRunAll"
+        Me.lnkRunAll.Size = New System.Drawing.Size(83, 13)
+        Me.lnkRunAll.TabIndex = 2
+        Me.lnkRunAll.TabStop = True
+        Me.lnkRunAll.Text = "Run ALL Wards"
         '
         'lstProcessing
         '
@@ -77,26 +77,26 @@ Partial Class frmSnapServer
         Me.lstProcessing.Size = New System.Drawing.Size(227, 329)
         Me.lstProcessing.TabIndex = 3
         '
-        'LinkLabel2
+        'lnkSetup
         '
-        Me.LinkLabel2.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.LinkLabel2.AutoSize = True
-        Me.LinkLabel2.Location = New System.Drawing.Point(689, 367)
-        Me.LinkLabel2.Name = "LinkLabel2"
-        Me.LinkLabel2.Size = New System.Drawing.Size(35, 13)
-        Me.LinkLabel2.TabIndex = 4
-        Me.LinkLabel2.TabStop = True
-        Me.LinkLabel2.Text = "Setup"
+        Me.lnkSetup.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.lnkSetup.AutoSize = True
+        Me.lnkSetup.Location = New System.Drawing.Point(689, 367)
+        Me.lnkSetup.Name = "lnkSetup"
+        Me.lnkSetup.Size = New System.Drawing.Size(35, 13)
+        Me.lnkSetup.TabIndex = 4
+        Me.lnkSetup.TabStop = True
+        Me.lnkSetup.Text = "Setup"
         '
-        'LinkLabel3
+        'lnkRunSingleWard
         '
-        Me.LinkLabel3.AutoSize = True
-        Me.LinkLabel3.Location = New System.Drawing.Point(12, 367)
-        Me.LinkLabel3.Name = "LinkLabel3"
-        Me.LinkLabel3.Size = New System.Drawing.Size(88, 13)
-        Me.LinkLabel3.TabIndex = 5
-        Me.LinkLabel3.TabStop = True
-        Me.LinkLabel3.Text = "Run Single Ward"
+        Me.lnkRunSingleWard.AutoSize = True
+        Me.lnkRunSingleWard.Location = New System.Drawing.Point(12, 367)
+        Me.lnkRunSingleWard.Name = "lnkRunSingleWard"
+        Me.lnkRunSingleWard.Size = New System.Drawing.Size(88, 13)
+        Me.lnkRunSingleWard.TabIndex = 5
+        Me.lnkRunSingleWard.TabStop = True
+        Me.lnkRunSingleWard.Text = "Run Single Ward"
         '
         'lnkCopyPhotos
         '
@@ -151,10 +151,10 @@ Partial Class frmSnapServer
         Me.Controls.Add(Me.lblProcessing)
         Me.Controls.Add(Me.lnkAbortAuto)
         Me.Controls.Add(Me.lnkCopyPhotos)
-        Me.Controls.Add(Me.LinkLabel3)
-        Me.Controls.Add(Me.LinkLabel2)
+        Me.Controls.Add(Me.lnkRunSingleWard)
+        Me.Controls.Add(Me.lnkSetup)
         Me.Controls.Add(Me.lstProcessing)
-        Me.Controls.Add(Me.LinkLabel1)
+        Me.Controls.Add(Me.lnkRunAll)
         Me.Controls.Add(Me.lstRoads)
         Me.Controls.Add(Me.lstWards)
         Me.Name = "frmSnapServer"
@@ -165,10 +165,10 @@ Partial Class frmSnapServer
     End Sub
     Friend WithEvents lstWards As System.Windows.Forms.ListBox
     Friend WithEvents lstRoads As System.Windows.Forms.ListBox
-    Friend WithEvents LinkLabel1 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnkRunAll As System.Windows.Forms.LinkLabel
     Friend WithEvents lstProcessing As System.Windows.Forms.ListBox
-    Friend WithEvents LinkLabel2 As System.Windows.Forms.LinkLabel
-    Friend WithEvents LinkLabel3 As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnkSetup As System.Windows.Forms.LinkLabel
+    Friend WithEvents lnkRunSingleWard As System.Windows.Forms.LinkLabel
     Friend WithEvents lnkCopyPhotos As System.Windows.Forms.LinkLabel
     Friend WithEvents TimerAutorun As System.Windows.Forms.Timer
     Friend WithEvents lnkAbortAuto As System.Windows.Forms.LinkLabel

@@ -554,7 +554,7 @@ Public Class frmSnapServer
     End Sub
 
     Private Sub RunAllChecksNow()
-        LinkLabel1.Text = "Working..."
+        lnkRunAll.Text = "Working..."
         _bAuditting = True
         AppendSituationReport("* Situation as of " & pelritoUtils.StandardDate(DateTime.Now, True))
         AppendSituationReport("----------------------------------------")
@@ -564,10 +564,10 @@ Public Class frmSnapServer
             Dim sWard As String = lstWards.Items.Item(iCount)
             ProcessWard(lstWards.Tag, sWard)
         Next
-        LinkLabel1.Text = "Run Checks Now"
+        lnkRunAll.Text = "Run Checks Now"
     End Sub
 
-    Private Sub LinkLabel1_LinkClicked(sender As System.Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
+    Private Sub lnkRunAll_LinkClicked(sender As System.Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkRunAll.LinkClicked
         Dim bOK As Boolean = MessageBox.Show("Are you sure you want to process all wards", "Services", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes
         If bOK = False Then Exit Sub
         RunAllChecksNow()
@@ -578,16 +578,16 @@ Public Class frmSnapServer
         oForm.ShowDialog()
     End Sub
 
-    Private Sub ListBox1_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles lstProcessing.SelectedIndexChanged
+    Private Sub lstProcessing_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles lstProcessing.SelectedIndexChanged
 
     End Sub
 
-    Private Sub LinkLabel2_LinkClicked(sender As System.Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel2.LinkClicked
+    Private Sub lnkSetup_LinkClicked(sender As System.Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkSetup.LinkClicked
         ShowSetup()
 
     End Sub
 
-    Private Sub LinkLabel3_LinkClicked(sender As System.Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel3.LinkClicked
+    Private Sub lnkRunSingleWard_LinkClicked(sender As System.Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkRunSingleWard.LinkClicked
         Dim iChoice As Integer = lstWards.SelectedIndex
         If iChoice < 0 Then Exit Sub
         Dim sWard As String = lstWards.Items.Item(iChoice)
@@ -612,13 +612,13 @@ Public Class frmSnapServer
     End Sub
 
     Private Sub ProcessPhotosFromAllWards()
-        LinkLabel1.Text = "Working..."
+        lnkRunAll.Text = "Working..."
         For iCount As Integer = 0 To lstWards.Items.Count - 1
             lstWards.SelectedIndex = iCount
             Dim sWard As String = lstWards.Items.Item(iCount)
             ProcessWardPhotos(lstWards.Tag, sWard)
         Next
-        LinkLabel1.Text = "Run Checks Now"
+        lnkRunAll.Text = "Run Checks Now"
 
     End Sub
 
@@ -626,7 +626,7 @@ Public Class frmSnapServer
         ProcessPhotosFromAllWards()
     End Sub
 
-    Private Sub Timer1_Tick(sender As System.Object, e As System.EventArgs) Handles TimerAutorun.Tick
+    Private Sub TimerAutorun_Tick(sender As System.Object, e As System.EventArgs) Handles TimerAutorun.Tick
         _iTimeToAutoRun = _iTimeToAutoRun - 1
         lnkAbortAuto.Text = "Abort Autorun in " & _iTimeToAutoRun.ToString
         If _iTimeToAutoRun <= 0 Then

@@ -52,7 +52,7 @@ Public Class ServerTests
     Private Function RunWard(ByVal sWard As String) As List(Of String)
         _oServer.lstWards.SelectedItem = sWard
         _oServer.lstProcessing.Items.Clear()
-        ClickLink(_oServer.LinkLabel3)
+        ClickLink(_oServer.lnkRunSingleWard)
         Return _oServer.lstProcessing.Items.Cast(Of String).ToList
     End Function
 
@@ -81,7 +81,7 @@ Public Class ServerTests
         Dim lMessages As New List(Of String)
 
         AnswerNextMessage(DialogResult.Yes, lMessages)
-        ClickLink(oServer.LinkLabel1)
+        ClickLink(oServer.lnkRunAll)
 
         Assert.Equal({"Are you sure you want to process all wards"}, lMessages)
         Dim sLine As String = File.ReadAllLines(Path.Combine(_sQueue, "Main St-S01-Signs.JFL")).Single
