@@ -82,7 +82,7 @@ Public Class frmMainSnap
     Me.Visible = True
   End Sub
 
-  Public Shared Sub ShowBallon(ByRef myNotifyIcon As NotifyIcon, sTitle As String, sMsg As String)
+  Public Shared Sub ShowBalloon(ByRef myNotifyIcon As NotifyIcon, sTitle As String, sMsg As String)
     ' NotifyIcon.Text rejects more than 63 characters, so the tail is kept: "..." plus the last 60
     ' gives 63.
     If sMsg.Length > 63 Then sMsg = "..." & sMsg.Substring(sMsg.Length - 60)
@@ -126,7 +126,7 @@ Public Class frmMainSnap
 
     Clipboard.Clear()
     Clipboard.SetText(sOnlyName)
-    ShowBallon(Me.myNotifyIcon, _sActiveRoad, "File:" & sNewFoid)
+    ShowBalloon(Me.myNotifyIcon, _sActiveRoad, "File:" & sNewFoid)
     _bSnapTaken = True
     Return True
 
@@ -136,11 +136,11 @@ Public Class frmMainSnap
     StartFullScreenCapRoutine()
   End Sub
 
-  Private Function CopySpecificSettingsInPlace(sSpecificComapny As String) As Boolean
+  Private Function CopySpecificSettingsInPlace(sSpecificCompany As String) As Boolean
     Dim sFileNAME As String
     Dim sJSON As String
     Dim lNames As List(Of String)
-    sFileNAME = getAppPath() & "\miniconfigs\" & sSpecificComapny
+    sFileNAME = getAppPath() & "\miniconfigs\" & sSpecificCompany
     If Not System.IO.File.Exists(sFileNAME) Then Return False
     sJSON = System.IO.File.ReadAllText(sFileNAME)
     ' Newlines are removed before the field names and values are extracted.
@@ -251,19 +251,19 @@ Public Class frmMainSnap
   Private Sub PathToActiveRoadCentreLineToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles PathToActiveRoadCentreLineToolStripMenuItem.Click
     Dim fileLine As String = _sRootPhotoFolder & "\" & _sActiveRoad
     Clipboard.SetText(fileLine)
-    ShowBallon(Me.myNotifyIcon, "Clipboard Copy", _sRootPhotoFolder & "\" & _sActiveRoad)
+    ShowBalloon(Me.myNotifyIcon, "Clipboard Copy", _sRootPhotoFolder & "\" & _sActiveRoad)
   End Sub
 
   Private Sub PathToL3DTemplatesToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles PathToL3DTemplatesToolStripMenuItem.Click
     Dim fileLine As String = _sRootFolder & "\Files - L3D"
     Clipboard.SetText(fileLine)
-    ShowBallon(Me.myNotifyIcon, "Clipboard Copy", fileLine)
+    ShowBalloon(Me.myNotifyIcon, "Clipboard Copy", fileLine)
   End Sub
 
   Private Sub PathToSupplementarySHPsToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles PathToSupplementarySHPsToolStripMenuItem.Click
     Dim fileLine As String = _sRootFolder & "\Files - SHP"
     Clipboard.SetText(fileLine)
-    ShowBallon(Me.myNotifyIcon, "Clipboard Copy", fileLine)
+    ShowBalloon(Me.myNotifyIcon, "Clipboard Copy", fileLine)
   End Sub
 
   Private Sub SetupToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles SetupToolStripMenuItem.Click
@@ -344,7 +344,7 @@ indirect:
   Private Sub PathToActiveRoadExportFolderToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles PathToActiveRoadExportFolderToolStripMenuItem.Click
     Dim fileLine As String = _sRootPhotoFolder & "\" & _sActiveRoad & "\Export"
     Clipboard.SetText(fileLine)
-    ShowBallon(Me.myNotifyIcon, "Clipboard Copy", _sRootPhotoFolder & "\" & _sActiveRoad & "\Export")
+    ShowBalloon(Me.myNotifyIcon, "Clipboard Copy", _sRootPhotoFolder & "\" & _sActiveRoad & "\Export")
 
   End Sub
 

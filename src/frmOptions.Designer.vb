@@ -37,7 +37,7 @@ Partial Class frmOptions
         Me.Label9 = New System.Windows.Forms.Label()
         Me.txtPortalAccount = New System.Windows.Forms.TextBox()
         Me.Label8 = New System.Windows.Forms.Label()
-        Me.txtFinalImabeLibrary = New System.Windows.Forms.TextBox()
+        Me.txtFinalImageLibrary = New System.Windows.Forms.TextBox()
         Me.Label7 = New System.Windows.Forms.Label()
         Me.txtTown = New System.Windows.Forms.TextBox()
         Me.Label6 = New System.Windows.Forms.Label()
@@ -152,7 +152,7 @@ Partial Class frmOptions
         Me.GroupBox1.Controls.Add(Me.Label9)
         Me.GroupBox1.Controls.Add(Me.txtPortalAccount)
         Me.GroupBox1.Controls.Add(Me.Label8)
-        Me.GroupBox1.Controls.Add(Me.txtFinalImabeLibrary)
+        Me.GroupBox1.Controls.Add(Me.txtFinalImageLibrary)
         Me.GroupBox1.Controls.Add(Me.Label7)
         Me.GroupBox1.Controls.Add(Me.txtTown)
         Me.GroupBox1.Controls.Add(Me.Label6)
@@ -191,14 +191,14 @@ Partial Class frmOptions
         Me.Label8.TabIndex = 15
         Me.Label8.Text = "Final ImageLibrary"
         '
-        'txtFinalImabeLibrary
+        'txtFinalImageLibrary
         '
-        Me.txtFinalImabeLibrary.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.txtFinalImageLibrary.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.txtFinalImabeLibrary.Location = New System.Drawing.Point(13, 146)
-        Me.txtFinalImabeLibrary.Name = "txtFinalImabeLibrary"
-        Me.txtFinalImabeLibrary.Size = New System.Drawing.Size(411, 20)
-        Me.txtFinalImabeLibrary.TabIndex = 14
+        Me.txtFinalImageLibrary.Location = New System.Drawing.Point(13, 146)
+        Me.txtFinalImageLibrary.Name = "txtFinalImageLibrary"
+        Me.txtFinalImageLibrary.Size = New System.Drawing.Size(411, 20)
+        Me.txtFinalImageLibrary.TabIndex = 14
         '
         'Label7
         '
@@ -289,7 +289,7 @@ Partial Class frmOptions
     Friend WithEvents txtTown As System.Windows.Forms.TextBox
     Friend WithEvents Label6 As System.Windows.Forms.Label
     Friend WithEvents Label8 As System.Windows.Forms.Label
-    Friend WithEvents txtFinalImabeLibrary As System.Windows.Forms.TextBox
+    Friend WithEvents txtFinalImageLibrary As System.Windows.Forms.TextBox
     Friend WithEvents Label9 As System.Windows.Forms.Label
     Friend WithEvents txtPortalAccount As System.Windows.Forms.TextBox
     Friend WithEvents chkForceSnap As System.Windows.Forms.CheckBox

@@ -11,7 +11,7 @@ Public Class frmOptions
         pelritoUtils.SetConfigSetting("MXACTIVEROAD", cboWard.Text & "\" & cboRoadName.Text)
         pelritoUtils.SetConfigSetting("CHKSERVERMODE", IIf(chkServer.Checked = True, "1", "0"))
         pelritoUtils.SetConfigSetting("TXTTOWNLOOKUP", txtTown.Text)
-        pelritoUtils.SetConfigSetting("TXTFINALIMAGELIB", txtFinalImabeLibrary.Text)
+        pelritoUtils.SetConfigSetting("TXTFINALIMAGELIB", txtFinalImageLibrary.Text)
         pelritoUtils.SetConfigSetting("TXTPORTALACCOUNT", txtPortalAccount.Text)
         pelritoUtils.SetConfigSetting("CHKFORCESNAPCAPTURE", IIf(chkForceSnap.Checked = True, "1", "0"))
 
@@ -91,7 +91,7 @@ Public Class frmOptions
         End If
 
         txtTown.Text = pelritoUtils.GetConfigSetting("TXTTOWNLOOKUP")
-        txtFinalImabeLibrary.Text = pelritoUtils.GetConfigSetting("TXTFINALIMAGELIB")
+        txtFinalImageLibrary.Text = pelritoUtils.GetConfigSetting("TXTFINALIMAGELIB")
         txtPortalAccount.Text = pelritoUtils.GetConfigSetting("TXTPORTALACCOUNT")
 
     End Sub

@@ -7,12 +7,12 @@ Imports System.Net
 Public Class frmSnapServer
     Private _sTownLookupLines As New List(Of String)
     Private _sRootPhotoFolder As String
-    Private _bAuditting As Boolean = False
+    Private _bAuditing As Boolean = False
     Private _iTimeToAutoRun As Integer = 10
     Private _sAdminList As String
 
     Private Sub AppendSituationReport(sLine As String)
-        If _bAuditting = False Then Exit Sub
+        If _bAuditing = False Then Exit Sub
         Dim sFile As String = _sRootPhotoFolder & "\CurrentSituationReport.txt"
         If sLine.StartsWith("*") = True Then
             DeleteFile(sFile)
@@ -42,10 +42,10 @@ Public Class frmSnapServer
 
     End Sub
 
-    Private Sub LookupTown(sSiteCde As String, ByRef sLOCALITY As String, ByRef sTOWN As String)
+    Private Sub LookupTown(sSiteCode As String, ByRef sLOCALITY As String, ByRef sTOWN As String)
         For Each sLine As String In _sTownLookupLines
             Dim sCode As String = ExtractJSONfield("SITE_CODE", sLine)
-            If sCode = sSiteCde Then
+            If sCode = sSiteCode Then
                 sLOCALITY = ExtractJSONfield("LOCALITY", sLine)
                 sTOWN = ExtractJSONfield("TOWN", sLine)
                 Exit Sub
@@ -106,10 +106,10 @@ Public Class frmSnapServer
         'To make database import support easier, save a table schema
         Dim sFolder As String = Path.GetDirectoryName(sFinalJFL) & "\scripts"
         Directory.CreateDirectory(sFolder)
-        Dim sFinename As String = Path.GetFileNameWithoutExtension(sFinalJFL)
-        If getCharCount(sFinename, "-") <> 2 Then Return True
+        Dim sFileName As String = Path.GetFileNameWithoutExtension(sFinalJFL)
+        If getCharCount(sFileName, "-") <> 2 Then Return True
 
-        Dim sTable As String = getCSVField(2, sFinename, "-").ToLower
+        Dim sTable As String = getCSVField(2, sFileName, "-").ToLower
         Dim sSchema As String = "Galbevio"
         sFolder = sFolder & "\" & sTable & ".txt"
 
@@ -145,7 +145,7 @@ Public Class frmSnapServer
         Return True
     End Function
 
-    Private Function mkLowercasefieldNams(sLine As String) As String
+    Private Function mkLowercaseFieldNames(sLine As String) As String
         Dim sNewLine As String = sLine
         Dim lsnames As List(Of String) = ExtractJSONFieldNames(sLine)
         For Each sField As String In lsnames
@@ -162,7 +162,7 @@ Public Class frmSnapServer
 
         For Each sLine As String In lsData
 
-            sLine = mkLowercasefieldNams(sLine)
+            sLine = mkLowercaseFieldNames(sLine)
             Dim sDALDARIX As String = ExtractJSONfield("DALDARIX", sLine)
             If sDALDARIX <> "" Then
                 Dim sPartWard As String = getCSVField(0, sDALDARIX, "/")
@@ -555,7 +555,7 @@ Public Class frmSnapServer
 
     Private Sub RunAllChecksNow()
         lnkRunAll.Text = "Working..."
-        _bAuditting = True
+        _bAuditing = True
         AppendSituationReport("* Situation as of " & pelritoUtils.StandardDate(DateTime.Now, True))
         AppendSituationReport("----------------------------------------")
 
@@ -591,7 +591,7 @@ Public Class frmSnapServer
         Dim iChoice As Integer = lstWards.SelectedIndex
         If iChoice < 0 Then Exit Sub
         Dim sWard As String = lstWards.Items.Item(iChoice)
-        _bAuditting = False
+        _bAuditing = False
         ProcessWard(lstWards.Tag, sWard)
     End Sub
 
