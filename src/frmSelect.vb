@@ -55,10 +55,10 @@ Public Class frmSelect
 
     Private Sub frmSelect_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
         ' KeyPreview lets the form see Esc (27) and Enter (13) while the picture box has focus.
-        If (Asc(e.KeyChar) = 27) Then
+        If (Asc(e.KeyChar) = Keys.Escape) Then
             CleanFormClose()
         End If
-        If (Asc(e.KeyChar) = 13) Then
+        If (Asc(e.KeyChar) = Keys.Enter) Then
             SaveAndExit()
         End If
     End Sub
