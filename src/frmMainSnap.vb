@@ -19,7 +19,7 @@ Public Class frmMainSnap
   ''' Ctrl+Shift+F or S fires once per press rather than on every 10 ms tick.
   ''' </summary>
   Dim _bHotKeyDown As Boolean = False
-  Dim _iActiveHandle As Long
+  Dim _iActiveHandle As IntPtr
   Dim _bFORCEPhotos As Boolean = False
 
   Private Sub RestoreSetting()

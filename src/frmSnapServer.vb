@@ -203,7 +203,6 @@ Public Class frmSnapServer
 
     Private Sub ProcessSingleFeature(sSHP As String, sRoadID As String)
         Dim oJFL As New kVectorLib.JFLtoSHP
-        Dim iQty As Integer = 0
 
         Dim sTEMP As String = pelritoUtils.GetTempFolder
         Dim sRoadName As String = Path.GetFileNameWithoutExtension(sSHP)
@@ -385,7 +384,6 @@ Public Class frmSnapServer
         'http://dotnetzip.codeplex.com/releases/
         Try
             Dim oZIP As Ionic.Zip.ZipFile = New ZipFile(sZIP)
-            Dim i As Integer = 0
             Dim sBase As String = Path.GetFullPath(sFolder).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
 
             For Each Entry As ZipEntry In oZIP.Entries
@@ -431,7 +429,6 @@ Public Class frmSnapServer
     End Function
 
     Private Sub DeleteAnyUnZipMarkers(sdir As String)
-        Dim bAtLeastOnce As Boolean = False
         Dim asList() As String = Directory.GetFiles(sdir, "*.zip")
         If asList.Count = 0 Then Exit Sub
 
