@@ -205,12 +205,12 @@ Public Class frmSnapServer
         Dim oJFL As New kVectorLib.JFLtoSHP
 
         Dim sTEMP As String = pelritoUtils.GetTempFolder
-        Dim sRoadName As String = Path.GetFileNameWithoutExtension(sSHP)
-        Dim sTempJFL As String = sTEMP & "\" & sRoadName & ".JFL"
+        Dim sFeatureName As String = Path.GetFileNameWithoutExtension(sSHP)
+        Dim sTempJFL As String = sTEMP & "\" & sFeatureName & ".JFL"
 
         Dim sAccount As String = pelritoUtils.GetConfigSetting("TXTPORTALACCOUNT")
         Directory.CreateDirectory(pelritoUtils.GetMyDaldarixDesktopDataFolder & "\TransferQueue\" & sAccount)
-        Dim sFinalJFL As String = pelritoUtils.GetMyDaldarixDesktopDataFolder & "\TransferQueue\" & sAccount & "\" & sRoadID & "-" & sRoadName & ".JFL"
+        Dim sFinalJFL As String = pelritoUtils.GetMyDaldarixDesktopDataFolder & "\TransferQueue\" & sAccount & "\" & sRoadID & "-" & sFeatureName & ".JFL"
         oJFL.ConvertSHPtoJFL(sSHP, sTempJFL, "")
         PrepareJFLForImport(sTempJFL, sFinalJFL)
         AddToReportListBox("   QUEUE: " & Path.GetFileNameWithoutExtension(sFinalJFL))
